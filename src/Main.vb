@@ -9,7 +9,10 @@ Imports System.Security.Cryptography
 ''' assumes the fixed-size designer layout.
 ''' </summary>
 Friend Class Main
-    Private WebPage As String = "https://www.puzzles.example/clueless_helper_server.php"
+    ''' <summary>
+    ''' The puzzle server; the setting CLUELESS_WEBPAGE, where the environment gives it, points it elsewhere.
+    ''' </summary>
+    Private WebPage As String = If(Environment.GetEnvironmentVariable("CLUELESS_WEBPAGE"), "https://www.puzzles.example/clueless_helper_server.php")
     Private ComputerHash As String
     Private Puzzle As Puzzle
     Private BigFont As New Font("Arial", 18, FontStyle.Bold)
@@ -817,8 +820,8 @@ Friend Class Main
     Private Sub MenuSaveFree_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuSaveFree.Click
         Call PauseTimer()
         If SaveDlg.ShowDialog(Me) = System.Windows.Forms.DialogResult.Cancel Then Exit Sub
-        ' Saved with the fixed key in place of this computer's hash.
-        Puzzle.Save(SaveDlg.FileName, "<FREE_SAMPLE_KEY>", TimerOffset)
+        ' Saved with the free seed in place of this computer's hash, so it opens on any computer.
+        Puzzle.Save(SaveDlg.FileName, Puzzle.FreeHash, TimerOffset)
         OpenDlg.FileName = SaveDlg.FileName
         Me.Text = "Clueless Helper - " & System.IO.Path.GetFileNameWithoutExtension(SaveDlg.FileName)
     End Sub
@@ -1027,7 +1030,7 @@ Friend Class Main
     ''' Returns the salted SHA1 of hs as 40 upper-case hex characters, in the same format as the
     ''' computer hash.
     ''' </summary>
-    Private Function GetHash(ByVal hs As String) As String
+    Friend Shared Function GetHash(ByVal hs As String) As String
         ' Computes the salted SHA1 checksum of the string as hex
         Dim buff() As Byte = Encoding.UTF8.GetBytes("<HASH_SALT>" & hs)
         Dim hash() As Byte = New SHA1CryptoServiceProvider().ComputeHash(buff)

@@ -192,9 +192,9 @@ Public Class Puzzle
                     dg = Integer.Parse(li.Substring(ci + 3, 1))
                     Me.Grids(gi).Cells(ci).GivenDigit = dg
                 Next
-                ' Reset rebuilds play state from the givens, so pencil-mark lines must come after
-                ' this point or Reset discards them.
-                If gi = Me.GridMax Then
+                ' Reset rebuilds play state from the givens once the last grid that Save writes is
+                ' read, so pencil-mark lines must come after this point or Reset discards them.
+                If gi = Me.GridMax - If(Me.Format = PuzzleFormat.Samurai, 0, 1) Then
                     Me.Loaded = True
                     Me.Reset()
                 End If
