@@ -828,7 +828,13 @@ Friend Class Main
 
     Private Sub MenuHelpTopics_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuHelpTopics.Click
         Try
-            System.Diagnostics.Process.Start("https://www.puzzles.example/chguide.php")
+            Dim guide As String = "https://www.puzzles.example/chguide.php"
+            ' Mono opens no address by itself on Linux, so the desktop's xdg-open is handed it there.
+            If Environment.OSVersion.Platform = PlatformID.Unix Then
+                System.Diagnostics.Process.Start("xdg-open", guide)
+            Else
+                System.Diagnostics.Process.Start(guide)
+            End If
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Browser Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
