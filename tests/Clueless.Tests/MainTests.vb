@@ -2,10 +2,6 @@
 ''' The jobs of the main window, driven through its own handlers and keys.
 ''' </summary>
 Public Class MainTests
-    Private Shared Function TempFile(ByVal ext As String) As String
-        Return Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ext)
-    End Function
-
     ''' <summary>
     ''' The cell's centre in the detail view, with PaintGrid's geometry.
     ''' </summary>
@@ -72,7 +68,7 @@ Public Class MainTests
     <Fact>
     Sub SaveAsSaveAndOpenKeepTheGameAndClock()
         Ui.Run(Sub()
-                   Dim fn As String = TempFile(".clu")
+                   Dim fn As String = Ui.TempFile(".clu")
                    Dim mf As Main = Ui.NewMain()
                    Ui.Click(mf, "MenuGetCX_Click")
                    Ui.Click(mf, "TimerBox_Click")
@@ -306,7 +302,7 @@ Public Class MainTests
     <Fact>
     Sub OnlineUserGuideGoesToTheDesktopBrowser()
         Ui.Run(Sub()
-                   Dim dir As String = TempFile("")
+                   Dim dir As String = Ui.TempFile("")
                    Directory.CreateDirectory(dir)
                    File.WriteAllText(Path.Combine(dir, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & dir & "/url""" & vbLf)
                    Process.Start("chmod", "+x " & Path.Combine(dir, "xdg-open")).WaitForExit()
@@ -384,7 +380,7 @@ Public Class MainTests
     <Fact>
     Sub OwnerMenuStaysHiddenAndItsItemsWork()
         Ui.Run(Sub()
-                   Dim fn As String = TempFile(".clu")
+                   Dim fn As String = Ui.TempFile(".clu")
                    Dim mf As Main = Ui.NewMain()
                    Assert.False(CType(Ui.Member(mf, "MenuGarrinor"), MenuItem).Visible)
                    Clipboard.SetText(String.Concat(Enumerable.Range(1, 9).Select(Function(g) Ui.Data("explosion-2026-11-22", g.ToString))))

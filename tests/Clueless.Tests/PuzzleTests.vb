@@ -6,10 +6,6 @@ Public Class PuzzleTests
         Return (b \ 3) * 27 + (b Mod 3) * 3
     End Function
 
-    Private Shared Function TempFile() As String
-        Return Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".clu")
-    End Function
-
     <Fact>
     Sub LinkedGridsShareCells()
         Dim cl As New Puzzle(PuzzleFormat.Clueless)
@@ -80,7 +76,7 @@ Public Class PuzzleTests
 
     <Fact>
     Sub SaveThenOpenBringsBackGivensMarksAndTime()
-        Dim fn As String = TempFile()
+        Dim fn As String = Ui.TempFile(".clu")
         Dim pz As New Puzzle(PuzzleFormat.Explosion)
         pz.Grids(3).Cells(5).SetGiven(8)
         pz.Loaded = True
@@ -102,7 +98,7 @@ Public Class PuzzleTests
 
     <Fact>
     Sub OpenShowsTheFileStateAloneOverAPlayedPuzzle()
-        Dim fn As String = TempFile()
+        Dim fn As String = Ui.TempFile(".clu")
         Dim sv As New Puzzle(PuzzleFormat.Clueless)
         sv.Grids(5).Cells(0).SetGiven(4)
         sv.Loaded = True
@@ -121,7 +117,7 @@ Public Class PuzzleTests
 
     <Fact>
     Sub OpenRefusesForeignUnhashedAndOtherFiles()
-        Dim fn As String = TempFile()
+        Dim fn As String = Ui.TempFile(".clu")
         Dim sv As New Puzzle(PuzzleFormat.Samurai)
         sv.Grids(2).Cells(40).SetGiven(5)
         sv.Save(fn, "KEY-A", 0)

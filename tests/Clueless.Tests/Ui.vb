@@ -41,6 +41,10 @@ Friend Module Ui
         Return mf
     End Function
 
+    Function TempFile(ByVal ext As String) As String
+        Return Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ext)
+    End Function
+
     ''' <summary>
     ''' A grid line of one of the stand-in's puzzle files, such as Data("samurai-2026-12-01", "1").
     ''' </summary>
