@@ -84,8 +84,8 @@ Public Class Server
         If dash < 0 Then Return Problem("Unknown request")
         Dim verb As String = request.Substring(0, dash)
         Dim fmt As String = request.Substring(dash + 1)
-        Dim found As List(Of PuzzleFile) = Puzzles.FindAll(Function(p) p.Format = fmt)
         If verb <> "get" And verb <> "catalog" Then Return Problem("Unknown request")
+        Dim found As List(Of PuzzleFile) = Puzzles.FindAll(Function(p) p.Format = fmt)
         If found.Count = 0 Then Return Problem("Unknown puzzle format")
         If verb = "catalog" Then
             Dim ls As New List(Of String)
