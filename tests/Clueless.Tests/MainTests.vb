@@ -331,7 +331,9 @@ Public Class MainTests
                    Dim shown As String = Nothing
                    Dim seen = Ui.Dialogs(Sub() Ui.Click(mf, "MenuAbout_Click"), Sub(f) shown = CType(f, About).LabelVersion.Text)
                    Assert.Equal({"About Clueless Helper"}, seen)
-                   Assert.Equal("Version " & Application.ProductVersion, shown)
+                   ' The Clueless assembly's own version, as digits and dots alone.
+                   Assert.Matches("^Version [0-9.]+$", shown)
+                   Assert.Equal("Version " & GetType(Main).Assembly.GetCustomAttribute(Of AssemblyInformationalVersionAttribute)().InformationalVersion, shown)
                    mf.Close()
                End Sub)
     End Sub
