@@ -39,11 +39,20 @@ Public Class Cell
     Public Sub SetGiven(ByVal dg As Integer)
         Me.GivenDigit = dg
     End Sub
+    ''' <summary>
+    ''' A placed digit is the cell's only open candidate.
+    ''' </summary>
     Public Sub Place(ByVal dg As Integer)
         Me.Digit = dg
+        For Each ca As Candidate In Me.Candidates
+            ca.Eliminated = (ca.Digit <> dg)
+        Next
     End Sub
+    ''' <summary>
+    ''' Empties the cell and opens all nine candidates again, as Reset does.
+    ''' </summary>
     Public Sub Clear()
-        Me.Digit = 0
+        Me.Reset()
     End Sub
     Public Sub Reset()
         Me.Digit = 0

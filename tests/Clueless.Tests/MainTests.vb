@@ -158,6 +158,7 @@ Public Class MainTests
         Ui.Run(Sub()
                    Dim mf As Main = Ui.NewMain()
                    Dim pz As Puzzle = Ui.PuzzleOf(mf)
+                   Ui.Click(mf, "MenuGetCS_Click")
                    Ui.Press(mf, Keys.D1)
                    ClickCell(mf, 10)
                    Assert.Equal(10, pz.SelectedCell)
@@ -196,6 +197,20 @@ Public Class MainTests
                    Next
                    Ui.Click(mf, "GridBox_DoubleClick")
                    Assert.Equal(9, ce.Digit)
+                   ' Row 1 holds the givens 6, 5, 8, 7 and 3. With 2 and 3 struck from its other
+                   ' empty cells, a highlighted 2 is forced into cell 5, and the given 3 is not.
+                   For Each n As Integer In {2, 6, 7}
+                       ClickCell(mf, n)
+                       Ui.Press(mf, Keys.D2 Or Keys.Control)
+                       Ui.Press(mf, Keys.D3 Or Keys.Control)
+                   Next
+                   ClickCell(mf, 5)
+                   Ui.Mouse(mf, "DigitBox_MouseDown", 3 * 22 + 5, 5)
+                   Ui.Click(mf, "GridBox_DoubleClick")
+                   Assert.Equal(0, pz.Grids(0).Cells(5).Digit)
+                   Ui.Press(mf, Keys.OemComma)
+                   Ui.Click(mf, "GridBox_DoubleClick")
+                   Assert.Equal(2, pz.Grids(0).Cells(5).Digit)
                    mf.Close()
                End Sub)
     End Sub
@@ -208,10 +223,12 @@ Public Class MainTests
                    Dim undo As MenuItem = CType(Ui.Member(mf, "MenuUndo"), MenuItem)
                    Ui.Press(mf, Keys.D2)
                    Ui.Press(mf, Keys.D7 Or Keys.Control)
+                   Ui.Press(mf, Keys.Right)
                    Ui.Press(mf, Keys.D4)
                    Assert.True(undo.Enabled)
                    Ui.Click(mf, "MenuUndo_Click")
-                   Assert.Equal(0, pz.Grids(1).Cells(0).Digit)
+                   ' An undone placement leaves an empty cell with all nine candidates open.
+                   Assert.Equal("123456789", pz.Grids(1).Cells(1).Pencilmarks)
                    Assert.True(pz.Grids(1).Cells(0).Candidates(6).Eliminated)
                    Assert.True(undo.Enabled)
                    Ui.Click(mf, "MenuUndo_Click")
