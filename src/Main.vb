@@ -209,6 +209,7 @@ Friend Class Main
         If Puzzle.ShowOverview Then
             e.Graphics.DrawRectangle(sp, 0, 0, 48, 48)
         End If
+        sp.Dispose()
     End Sub
 
     Private Sub PaintPuzzleButton(ByVal g As Graphics, ByVal x As Integer, ByVal y As Integer, ByVal sx As Integer, ByVal sp As Pen)
@@ -230,6 +231,7 @@ Friend Class Main
         Else
             gr.DrawRectangle(SystemPens.ControlDark, 1, 1, 14, 14)
         End If
+        sp.Dispose()
     End Sub
 
     Private Sub CentralBox_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles CentralBox.MouseDown

@@ -178,52 +178,55 @@ Public Class Puzzle
                 Me.SetFormat(PuzzleFormat.Samurai, False)
         End Select
         li = Me.ReadLine(sr)
-        While Not (li Is Nothing)
-            If li.StartsWith("T") Then
-                tm = Integer.Parse(li.Substring(2))
-            End If
-            Dim gi As Integer
-            ' Format is "G1=" plus 81 digits. The grid number is a single character, so "G10"
-            ' lines are skipped.
-            If li.StartsWith("G") And Not li.StartsWith("G10") Then
-                gi = Integer.Parse(li.Substring(1, 1)) - 1
-                For ci As Integer = 0 To 80
-                    Dim dg As Integer
-                    dg = Integer.Parse(li.Substring(ci + 3, 1))
-                    Me.Grids(gi).Cells(ci).GivenDigit = dg
-                Next
-                ' Reset rebuilds play state from the givens once the last grid that Save writes is
-                ' read, so pencil-mark lines must come after this point or Reset discards them.
-                If gi = Me.GridMax - If(Me.Format = PuzzleFormat.Samurai, 0, 1) Then
-                    Me.Loaded = True
-                    Me.Reset()
+        Try
+            While Not (li Is Nothing)
+                If li.StartsWith("T") Then
+                    tm = Integer.Parse(li.Substring(2))
                 End If
-            End If
-            Dim row As Integer, col As Integer
-            ' Format is "Pg:r=" plus 9 space-separated tokens. A single character places that
-            ' digit. A longer token lists the remaining candidates. For "129", digits 3 to 8 are
-            ' eliminated.
-            If li.StartsWith("P") And Not li.StartsWith("P10") Then
-                gi = Integer.Parse(li.Substring(1, 1)) - 1
-                row = Integer.Parse(li.Substring(3, 1)) - 1
-                col = 0
-                Dim w As String() = li.Substring(5).Split(CChar(" "))
-                For Each s As String In w
-                    If s.Length = 1 Then
-                        Me.Grids(gi).Rows(row).Cells(col).Place(Integer.Parse(s))
-                    Else
-                        For d As Integer = 1 To 9
-                            If s.IndexOf(d.ToString) < 0 Then
-                                Me.Grids(gi).Rows(row).Cells(col).Candidates(d - 1).Eliminated = True
-                            End If
-                        Next
+                Dim gi As Integer
+                ' Format is "G1=" plus 81 digits. The grid number is a single character, so "G10"
+                ' lines are skipped.
+                If li.StartsWith("G") And Not li.StartsWith("G10") Then
+                    gi = Integer.Parse(li.Substring(1, 1)) - 1
+                    For ci As Integer = 0 To 80
+                        Dim dg As Integer
+                        dg = Integer.Parse(li.Substring(ci + 3, 1))
+                        Me.Grids(gi).Cells(ci).GivenDigit = dg
+                    Next
+                    ' Reset rebuilds play state from the givens once the last grid that Save writes is
+                    ' read, so pencil-mark lines must come after this point or Reset discards them.
+                    If gi = Me.GridMax - If(Me.Format = PuzzleFormat.Samurai, 0, 1) Then
+                        Me.Loaded = True
+                        Me.Reset()
                     End If
-                    col += 1
-                Next
-            End If
-            li = Me.ReadLine(sr)
-        End While
-        sr.Close()
+                End If
+                Dim row As Integer, col As Integer
+                ' Format is "Pg:r=" plus 9 space-separated tokens. A single character places that
+                ' digit. A longer token lists the remaining candidates. For "129", digits 3 to 8 are
+                ' eliminated.
+                If li.StartsWith("P") And Not li.StartsWith("P10") Then
+                    gi = Integer.Parse(li.Substring(1, 1)) - 1
+                    row = Integer.Parse(li.Substring(3, 1)) - 1
+                    col = 0
+                    Dim w As String() = li.Substring(5).Split(CChar(" "))
+                    For Each s As String In w
+                        If s.Length = 1 Then
+                            Me.Grids(gi).Rows(row).Cells(col).Place(Integer.Parse(s))
+                        Else
+                            For d As Integer = 1 To 9
+                                If s.IndexOf(d.ToString) < 0 Then
+                                    Me.Grids(gi).Rows(row).Cells(col).Candidates(d - 1).Eliminated = True
+                                End If
+                            Next
+                        End If
+                        col += 1
+                    Next
+                End If
+                li = Me.ReadLine(sr)
+            End While
+        Finally
+            sr.Close()
+        End Try
         ' HashOK is set only when an "H=" line is read. A file without one fails.
         If Me.HashOK Then
             Me.Saved = True
