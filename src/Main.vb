@@ -52,43 +52,41 @@ Friend Class Main
 
     Private Sub PasteFromClipboard()
         Dim cbd As IDataObject = Clipboard.GetDataObject
-        Dim dig As Integer
-        Dim code As Integer
+        Dim count As Integer
         If cbd.GetDataPresent("System.String", True) = False Then
             MessageBox.Show("No string on clipboard", "Paste Error", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
         End If
         Dim clip As String = Convert.ToString(cbd.GetData("System.String", True))
-        code = 0
+        count = 0
         For Each chr As Char In clip
             If Char.IsDigit(chr) Then
-               code += 1
+               count += 1
             ElseIf "abcdefghiABCDEFGHI".IndexOf(chr) >= 0 Then
-               code += 1
+               count += 1
             End If
         Next chr
         ' 729 is nine grids of 81 cells and 405 is five grids of 81, so the text must fill every
         ' cell of a whole puzzle. All other characters count as separators and are ignored.
-        If code <> 729 AndAlso code <> 405 Then
+        If count <> 729 AndAlso count <> 405 Then
             MessageBox.Show("No Clueless or Samurai data on clipboard", "Paste Error", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
         End If
-        code = 0
+        count = 0
         ' This loop must use the same character test as the counting loop above so each character
         ' lands on the cell it was counted for. For example, the character at position 100 goes to
         ' grid 1, cell 19.
         For Each chr As Char In clip
             If Char.IsDigit(chr) Then
-                Dim gi As Integer = code \ 81
-                Dim ci As Integer = code Mod 81
-                dig = Integer.Parse(chr.ToString)
-                Puzzle.Grids(gi).Cells(ci).SetGiven(dig)
-                code += 1
+                Dim gi As Integer = count \ 81
+                Dim ci As Integer = count Mod 81
+                Puzzle.Grids(gi).Cells(ci).SetGiven(Integer.Parse(chr.ToString))
+                count += 1
             ElseIf "abcdefghiABCDEFGHI".IndexOf(chr) >= 0 Then
-                Dim gi As Integer = code \ 81
-                Dim ci As Integer = code Mod 81
+                Dim gi As Integer = count \ 81
+                Dim ci As Integer = count Mod 81
                 Puzzle.Grids(gi).Cells(ci).SetGiven(0)
-                code += 1
+                count += 1
             End If
         Next chr
         Call SetLoaded(True)
@@ -759,10 +757,7 @@ Friend Class Main
             Dim cp = Puzzle.SelectedGrid.Cells(Puzzle.SelectedCell)
             ' AutoPlaced takes a 1-based grid number. Its result only decides whether the grid is
             ' repainted.
-            Dim grid As Integer = Puzzle.SelectedGridIndex + 1
-            Dim chan As Boolean
-            chan = Puzzle.Moves.AutoPlaced(cp, grid, Puzzle.SelectedDigit)
-            If chan Then GridBox.Refresh()
+            If Puzzle.Moves.AutoPlaced(cp, Puzzle.SelectedGridIndex + 1, Puzzle.SelectedDigit) Then GridBox.Refresh()
             CandidateBox.Refresh()
             ' Undo follows the move count, since AutoPlaced may have added moves.
             MenuUndo.Enabled = Puzzle.Moves.Count > 0
@@ -886,14 +881,14 @@ Friend Class Main
             Dim webReq As HttpWebRequest = WebRequest.CreateHttp(myUri)
             webReq.UserAgent = "CluelessHelper.exe"
             webResp = webReq.GetResponse()
-            Dim reader As IO.Stream = webResp.GetResponseStream()
+            Dim stream As IO.Stream = webResp.GetResponseStream()
             Dim encode As Encoding = System.Text.Encoding.GetEncoding("utf-8")
             ' The format is switched only after the server has answered, so a failed connection
             ' leaves the current puzzle untouched.
             Call Puzzle.SetFormat(pf, False)
-            Dim readr As IO.StreamReader = New System.IO.StreamReader(reader, encode)
-            Dim resp As String = readr.ReadToEnd()
-            readr.Close()
+            Dim reader As IO.StreamReader = New System.IO.StreamReader(stream, encode)
+            Dim resp As String = reader.ReadToEnd()
+            reader.Close()
             Dim jsdoc As Json.JsonDocument = New Json.JsonDocument(resp)
             For Each token As KeyValuePair(Of String, Json.JsonNode) In jsdoc.Root.Properties
                 Select Case token.Key
@@ -1091,7 +1086,6 @@ Friend Class Main
 
     Private Sub TimerBox_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles TimerBox.Paint
         Dim tx As Integer = TimerOffset
-        Dim xr As Long
         Dim tr As Boolean = Timer1.Enabled
         If tr Then
             tx += Environment.TickCount - StartTick
@@ -1099,9 +1093,7 @@ Friend Class Main
         ' TimerOffset and the tick difference are milliseconds, and multiplying by 10,000 gives
         ' .NET ticks of 100 ns. For example, 3,723,000 ms shows as 01:02:03. The format shows
         ' hours of the day, so a total of 24 hours or more shows only the remainder.
-        xr = tx * 10000L
-        Dim dt As Date = New Date(xr)
-        Dim ct As String = dt.ToString("HH:mm:ss")
+        Dim ct As String = New Date(tx * 10000L).ToString("HH:mm:ss")
         If tr Then
             ControlPaint.DrawBorder3D(e.Graphics, 0, 0, TimerBox.Width, TimerBox.Height, Border3DStyle.SunkenOuter, Border3DSide.All)
             e.Graphics.FillRectangle(SystemBrushes.ControlLight, 1, 1, TimerBox.Width - 2, TimerBox.Height - 2)
