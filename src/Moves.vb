@@ -12,8 +12,7 @@ Public Class Moves
         Me.Items.Clear()
     End Sub
     Public Sub Add(ByVal ce As Cell, ByVal dg As Integer, ByVal toggle As Boolean)
-        Dim mv As New Move(ce, dg, toggle)
-        Me.Items.Add(mv)
+        Me.Items.Add(New Move(ce, dg, toggle))
     End Sub
 
     ''' <summary>

@@ -189,9 +189,7 @@ Public Class Puzzle
                 If li.StartsWith("G") And Not li.StartsWith("G10") Then
                     gi = Integer.Parse(li.Substring(1, 1)) - 1
                     For ci As Integer = 0 To 80
-                        Dim dg As Integer
-                        dg = Integer.Parse(li.Substring(ci + 3, 1))
-                        Me.Grids(gi).Cells(ci).GivenDigit = dg
+                        Me.Grids(gi).Cells(ci).GivenDigit = Integer.Parse(li.Substring(ci + 3, 1))
                     Next
                     ' Reset rebuilds play state from the givens once the last grid that Save writes is
                     ' read, so pencil-mark lines must come after this point or Reset discards them.
@@ -208,8 +206,7 @@ Public Class Puzzle
                     gi = Integer.Parse(li.Substring(1, 1)) - 1
                     row = Integer.Parse(li.Substring(3, 1)) - 1
                     col = 0
-                    Dim w As String() = li.Substring(5).Split(CChar(" "))
-                    For Each s As String In w
+                    For Each s As String In li.Substring(5).Split(" "c)
                         If s.Length = 1 Then
                             Me.Grids(gi).Rows(row).Cells(col).Place(Integer.Parse(s))
                         Else
@@ -310,8 +307,7 @@ Public Class Puzzle
     ''' </summary>
     Private Function GetHash(ByVal hs As String) As String
         Dim byhs As Byte() = Encoding.UTF8.GetBytes(hs)
-        Dim shact As New SHA1CryptoServiceProvider
-        Dim byhv As Byte() = shact.ComputeHash(byhs)
+        Dim byhv As Byte() = New SHA1CryptoServiceProvider().ComputeHash(byhs)
         Dim s As String = ""
         For n As Integer = 0 To byhv.Length - 1
             Dim hx As String = byhv(n).ToString("X")
